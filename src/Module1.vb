@@ -125,6 +125,7 @@ Module Module1
     Private Function GetWizPoints(ByVal swFeat As Feature, ByRef dimAry() As String, ByRef oPoins(,) As Object) As Integer
         Dim swSubFeat As Feature
         Dim swSketch As Sketch
+        Dim swPoint As SketchPoint
         Dim varTransformData, oPoint, oVec As Object
         Dim n, i As Integer
 
@@ -136,7 +137,7 @@ Module Module1
                 swSketch = swSubFeat.GetSpecificFeature2
                 varTransformData = swSketch.ModelToSketchTransform.Inverse.ArrayData
                 oVec = SetMatrixVec(0, 0, 1, varTransformData)
-                For Each swPoint As SketchPoint In swSketch.GetSketchPoints2
+                For Each swPoint In swSketch.GetSketchPoints2
                     oPoint = SetMatrixPoint(swPoint.X, swPoint.Y, swPoint.Z, varTransformData)
                     ReDim Preserve dimAry(n), oPoins(5, n)
                     For i = 0 To 2
@@ -165,9 +166,10 @@ Module Module1
     Public Function SetMatrix(ByVal oBox As Object, ByVal varTransformData As Object) As Object
         Dim cnt, i As Integer
         Dim oPoint As Object
+        Dim retBox() As Object
 
         cnt = oBox.Length
-        Dim retBox(cnt - 1) As Object
+        ReDim retBox(cnt - 1)
         For i = 0 To cnt - 1
             retBox(i) = oBox(i)
         Next
