@@ -127,29 +127,29 @@ Module Module1
         Dim swSketch As Sketch
         Dim swPoint As SketchPoint
         Dim varTransformData, oPoint, oVec As Object
-        Dim n, i As Integer
+        Dim strWiz() As String = Nothing
+        Dim oFeats() As Object = Nothing
+        Dim cnt, n, k, i As Integer
 
+        cnt = GetWizFeats(swFeat, strWiz, oFeats)
         n = 0
-        Do While swFeat IsNot Nothing
-            If swFeat.GetTypeName2 = "HoleWzd" Then
-                '' 配置スケッチ
-                swSubFeat = swFeat.GetFirstSubFeature
-                swSketch = swSubFeat.GetSpecificFeature2
-                varTransformData = swSketch.ModelToSketchTransform.Inverse.ArrayData
-                oVec = SetMatrixVec(0, 0, 1, varTransformData)
-                For Each swPoint In swSketch.GetSketchPoints2
-                    oPoint = SetMatrixPoint(swPoint.X, swPoint.Y, swPoint.Z, varTransformData)
-                    ReDim Preserve dimAry(n), oPoins(5, n)
-                    For i = 0 To 2
-                        oPoins(i, n) = oPoint(i)
-                        oPoins(i + 3, n) = oVec(i)
-                    Next
-                    dimAry(n) = GetWizName(swFeat)
-                    n = n + 1
+        For k = 0 To cnt - 1
+            '' 配置スケッチ
+            swSubFeat = oFeats(k).GetFirstSubFeature
+            swSketch = swSubFeat.GetSpecificFeature2
+            varTransformData = swSketch.ModelToSketchTransform.Inverse.ArrayData
+            oVec = SetMatrixVec(0, 0, 1, varTransformData)
+            For Each swPoint In swSketch.GetSketchPoints2
+                oPoint = SetMatrixPoint(swPoint.X, swPoint.Y, swPoint.Z, varTransformData)
+                ReDim Preserve dimAry(n), oPoins(5, n)
+                For i = 0 To 2
+                    oPoins(i, n) = oPoint(i)
+                    oPoins(i + 3, n) = oVec(i)
                 Next
-            End If
-            swFeat = swFeat.GetNextFeature
-        Loop
+                dimAry(n) = strWiz(k)
+                n = n + 1
+            Next
+        Next
         Return n
     End Function
 

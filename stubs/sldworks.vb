@@ -43,7 +43,7 @@ Namespace SolidWorks.Interop.sldworks
                 Select Case strAry(0)
                     Case "doc"
                         If strAry(2) = "assembly" Then
-                            oDoc = New AssemblyDoc(Me, strAry(1), swDocumentTypes_e.swDocASSEMBLY)
+                            oDoc = New AssemblyDoc(Me, strAry(1))
                         Else
                             oDoc = New PartDoc(Me, strAry(1), ToNumbers(strAry(4)))
                             oDoc.Extension.ToolboxPartType = CInt(strAry(3))
@@ -138,8 +138,8 @@ Namespace SolidWorks.Interop.sldworks
         Inherits ModelDoc2
         Friend oComps As New List(Of Component2)
 
-        Friend Sub New(ByVal app As SldWorks, ByVal path As String, ByVal docType As Integer)
-            MyBase.New(app, path, docType)
+        Friend Sub New(ByVal app As SldWorks, ByVal path As String)
+            MyBase.New(app, path, swDocumentTypes_e.swDocASSEMBLY)
         End Sub
 
         ' Every level when ToplevelOnly is False
