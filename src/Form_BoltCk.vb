@@ -19,7 +19,7 @@ Public Class Form_BoltCk
         aModSw = swApplication.ActiveDoc
         ' GetType here is the ModelDoc2 member that returns the document type as an
         ' swDocumentTypes_e value, not Object.GetType. Only assemblies pass this check.
-        If aModSw.GetType <> _
+        If aModSw Is Nothing OrElse aModSw.GetType <> _
             swDocumentTypes_e.swDocASSEMBLY Then
             MsgBox("アセンブリではありません")
             aModSw = Nothing
@@ -129,7 +129,7 @@ Public Class Form_BoltCk
 
 
         aModSw = swApplication.ActiveDoc
-        If aModSw.GetType <> _
+        If aModSw Is Nothing OrElse aModSw.GetType <> _
             swDocumentTypes_e.swDocASSEMBLY Then
             MsgBox("アセンブリではありません")
             aModSw = Nothing
@@ -226,7 +226,7 @@ msgExit:
 
 
         aModSw = swApplication.ActiveDoc
-        If aModSw.GetType <> _
+        If aModSw Is Nothing OrElse aModSw.GetType <> _
             swDocumentTypes_e.swDocASSEMBLY Then
             MsgBox("アセンブリではありません")
             aModSw = Nothing

@@ -64,6 +64,28 @@ Public Class Form_BoltCkTests
     End Sub
 
     <Test>
+    Public Sub NoDocument_ShowsTheMessage()
+        Dim cnt As Integer = 0
+        Dim onIdle As EventHandler = Sub()
+                                         For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot oForm).ToArray
+                                             cnt += 1
+                                             oBox.Close()
+                                         Next
+                                     End Sub
+        Environment.SetEnvironmentVariable("SW_STUB_MODEL", Nothing)
+        swApplication = New SldWorks
+        AddHandler Application.Idle, onIdle
+        Try
+            For Each oButton As Button In {oForm.Button2, oForm.Button3, oForm.Button4}
+                oButton.PerformClick()
+            Next
+        Finally
+            RemoveHandler Application.Idle, onIdle
+        End Try
+        Assert.That(cnt, [Is].EqualTo(3))
+    End Sub
+
+    <Test>
     Public Sub Button2_ListsAndHighlightsTheBolts()
         CkJob(oForm.Button2, {"1|JIS_Bolt-1|JIS|M10", "2|ISO_Bolt-1|ISO|M8", "3|Sub-1/JIS_Bolt-2|JIS|M10", "4|JIS_Bolt-3|JIS|M10"},
               {"JIS_Bolt-1", "ISO_Bolt-1", "Sub-1/JIS_Bolt-2", "JIS_Bolt-3"})
