@@ -212,7 +212,7 @@ msgExit:
 
         Dim aModSw As ModelDoc2
         Dim swAssyDoc As AssemblyDoc
-        Dim oBoltBoxes() As Object = Nothing
+        Dim oBoltComps() As Object = Nothing
         Dim oBoltCent() As Object = Nothing
         Dim oBolts() As Object = Nothing
         Dim strNames() As String = Nothing
@@ -294,9 +294,9 @@ msgExit:
                             If (strDocName.IndexOf("nut", _
                                         StringComparison.OrdinalIgnoreCase) <= 0) Then
                                 ' These three arrays share index j. CkBoxVect and CkLength read
-                                ' oBoltCent(i), strNames(i) and oBoltBoxes(i) as the same bolt.
-                                ReDim Preserve oBoltBoxes(j), oBoltCent(j), strNames(j)
-                                oBoltBoxes(j) = oBolt
+                                ' oBoltCent(i), strNames(i) and oBoltComps(i) as the same bolt.
+                                ReDim Preserve oBoltComps(j), oBoltCent(j), strNames(j)
+                                oBoltComps(j) = oBolt
                                 If oBolt.GetParent Is Nothing Then
                                     swMathTransform = oBolt.Transform2
                                     varTransformData = swMathTransform.ArrayData
@@ -529,7 +529,7 @@ msgExit:
                 ' Only unmatched bolts are collected. dimPath reuses the bolt row format (name,
                 ' standard, size) that SetListViewPosi expects.
                 ReDim Preserve fNot(j), dimPath(j)
-                fNot(j) = oBoltBoxes(i)
+                fNot(j) = oBoltComps(i)
                 dimPath(j) = strDocName
                 j = j + 1
             End If
