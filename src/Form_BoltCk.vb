@@ -376,7 +376,7 @@ msgExit:
         Dim strDim() As String = Nothing
         Dim hcnt As Integer
         Dim dimAry() As String = Nothing
-        Dim dimPath() As String = Nothing
+        Dim strNotNames() As String = Nothing
         Dim oWizX() As Object = Nothing
         Dim oWizY() As Object = Nothing
         Dim oWizZ() As Object = Nothing
@@ -526,20 +526,20 @@ msgExit:
             Else
                 ckMark = "×"
 
-                ' Only unmatched bolts are collected. dimPath reuses the bolt row format (name,
+                ' Only unmatched bolts are collected. strNotNames keeps the bolt row format (name,
                 ' standard, size) that SetListViewPosi expects.
-                ReDim Preserve fNot(j), dimPath(j)
+                ReDim Preserve fNot(j), strNotNames(j)
                 fNot(j) = oBoltComps(i)
-                dimPath(j) = strDocName
+                strNotNames(j) = strDocName
                 j = j + 1
             End If
 
 
         Next
 
-        ' If every bolt matched, dimPath is Nothing, the list shows only headers, and nothing is
+        ' If every bolt matched, strNotNames is Nothing, the list shows only headers, and nothing is
         ' highlighted.
-        SetListViewPosi(dimPath)
+        SetListViewPosi(strNotNames)
         SetHilightBolt(aModSw, fNot)
 
         Me.Cursor = System.Windows.Forms.Cursors.Default
